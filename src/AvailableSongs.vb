@@ -510,8 +510,8 @@ Friend Module AvailableSongs
         ' The code below searches all songs at the moment because the playlist uses
         ' the artist song name for its key, ideally we would use a subkey to look up the
         ' PlayList Item
-        For i = 1 To PlayList.List.Count
-            oPlayListItem = CType(PlayList.List(i), PlayList.PlayListItem)
+        For i = 1 To PlayList.coPlayList.Count
+            oPlayListItem = CType(PlayList.coPlayList(i), PlayList.PlayListItem)
             If oPlayListItem.ArtistSongName = OldArtistSongName Then
                 oPlayListItem.ArtistSongName = NewArtistSongName
             End If

@@ -54,7 +54,7 @@ Public Class FreestyleText
 
     Private mbEraserOn As Boolean
     Private moSigBits() As Byte
-    Public Property SignatureBits(Optional ByVal UseSavedValue As Boolean = True) As Byte()
+    Default Public Property SignatureBits(ByVal UseSavedValue As Boolean) As Byte()
         Get
 
             ' Lines is an array of arraylists each containing a series of points
@@ -76,7 +76,7 @@ Public Class FreestyleText
     End Property
 
     Public Sub DrawSignature()
-        DrawSignature(Me.SignatureBits(), _graphics)
+        DrawSignature(Me.SignatureBits(True), _graphics)
     End Sub
 
     ''' <summary>

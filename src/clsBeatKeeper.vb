@@ -204,7 +204,7 @@ Public Class clsBeatKeeper
                 If miLoopIteration = 1 Then
                     If Not File.Exists(msSongFileName) Then
                         StopPlay()
-                        MsgBox("The file '" + sSongName + "' does not exist.", MsgBoxStyle.OkOnly + MsgBoxStyle.Critical, "An error occurred")
+                        MsgBox("The file '" + sSongName + "' does not exist.", MsgBoxStyle.OkOnly Or MsgBoxStyle.Critical, "An error occurred")
                         bSuccess = False
                     End If
                 End If
@@ -220,7 +220,7 @@ Public Class clsBeatKeeper
                     If Not bSuccess Then
                         StopPlay()
                         MsgBox("The file '" + sSongName + "' cannot be played.", _
-                            MsgBoxStyle.OkOnly + MsgBoxStyle.Critical, "An error occurred")
+                            MsgBoxStyle.OkOnly Or MsgBoxStyle.Critical, "An error occurred")
                     End If
                 End If
 

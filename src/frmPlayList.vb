@@ -74,10 +74,10 @@ Partial Public Class frmPlayList
             ' Adds songs in ascending Index order, starting at 1, so the screen follows each
             ' item's Index rather than its position in the collection; the inner scan makes this
             ' quadratic in the song count.
-            While i <= PlayList.Collection.Count
+            While i <= PlayList.coPlayList.Count
                 Dim j As Integer = 1
-                For j = 1 To PlayList.Collection.Count
-                    oPlayItem = PlayList.Collection(j)
+                For j = 1 To PlayList.coPlayList.Count
+                    oPlayItem = PlayList.coPlayList(j)
                     If oPlayItem.Index = i Then
                         lstSongs.Items.Add(oPlayItem.ArtistSongName)
                         i = i + 1

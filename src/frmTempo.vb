@@ -576,7 +576,7 @@ Public Class frmTempo
         mLoadSong()
         If PlayList.PlayInProgress Then
             PlayList.StopSong()
-            PlayList.PlaySong(Me.nbrBPM.Value)
+            PlayList.PlaySong(CInt(Me.nbrBPM.Value))
         End If
         ' Cleared after mLoadSong because filling the fields fires change handlers.
         cmdSave.Enabled = False
@@ -724,7 +724,7 @@ Public Class frmTempo
                     lbPlayList = True
                 Case eStartStyle.PlayPlayList, eStartStyle.ShowPlayList
                     ' Next is only useful when the playlist holds more than one song.
-                    Me.cmdNext.Enabled = PlayList.Songs.Count > 1
+                    Me.cmdNext.Enabled = PlayList.coPlayList.Count > 1
                     lbPlayList = StartStyle = eStartStyle.PlayPlayList
             End Select
             If moSong Is Nothing Then
