@@ -16,6 +16,13 @@ Public Class FreestyleText
     Inherits System.Windows.Forms.Control
 
     Public Event SignatureUpdate As EventHandler
+
+    Public Sub New()
+        _lines = New ArrayList
+        _points = New ArrayList
+        _pen = New Pen(Color.Black)
+    End Sub
+
     Private _bmp As Bitmap
     Private _graphics As Graphics
     Private _pen As Pen

@@ -38,6 +38,7 @@ Public Class frmTempo
     ''' Laid out as the native PROCESS_INFORMATION and passed as a class so the call can fill it.
     ''' The field order must not change.
     ''' </summary>
+    <Runtime.InteropServices.StructLayout(Runtime.InteropServices.LayoutKind.Sequential)> _
     Public Class ProcessInfo
         Public hProcess As IntPtr
         Public hThread As IntPtr
@@ -235,7 +236,7 @@ Public Class frmTempo
     ''' <summary>
     ''' Taps are ignored while playing and while the form is still loading.
     ''' </summary>
-    Private Sub pnlTapTempo_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles pnlTapTempo.Click
+    Private Sub pnlTapTempo_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles pnlTapTempo.Click, lblTapTempo.Click
         If Me.cmdPlay.Text = "Stop" Then
             'cannot tap when the song is playing
             Exit Sub
@@ -1015,35 +1016,35 @@ Public Class frmTempo
         End If
         Me.Focus()
     End Function
-    Private Sub Panel1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Panel1.Click
+    Private Sub Panel1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Panel1.Click, Label1.Click
         Me.mbGetNextLabel(Label1)
     End Sub
 
-    Private Sub Panel2_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Panel2.Click
+    Private Sub Panel2_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Panel2.Click, Label2.Click
         Me.mbGetNextLabel(Label2)
     End Sub
 
-    Private Sub Panel3_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Panel3.Click
+    Private Sub Panel3_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Panel3.Click, Label3.Click
         Me.mbGetNextLabel(Label3)
     End Sub
 
-    Private Sub Panel4_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Panel4.Click
+    Private Sub Panel4_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Panel4.Click, Label4.Click
         Me.mbGetNextLabel(Label4)
     End Sub
 
-    Private Sub Panel5_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Panel5.Click
+    Private Sub Panel5_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Panel5.Click, Label5.Click
         Me.mbGetNextLabel(Label5)
     End Sub
 
-    Private Sub Panel6_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Panel6.Click
+    Private Sub Panel6_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Panel6.Click, Label6.Click
         Me.mbGetNextLabel(Label6)
     End Sub
 
-    Private Sub Panel7_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Panel7.Click
+    Private Sub Panel7_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Panel7.Click, Label7.Click
         Me.mbGetNextLabel(Label7)
     End Sub
 
-    Private Sub Panel8_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Panel8.Click
+    Private Sub Panel8_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Panel8.Click, Label8.Click
         Me.mbGetNextLabel(Label8)
     End Sub
 
@@ -1051,12 +1052,12 @@ Public Class frmTempo
     ''' The "Page 1" selector sits on page 1 and brings page 2 forward. pnlPageSelector2 does the
     ''' reverse.
     ''' </summary>
-    Private Sub pnlPageSelector_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles pnlPageSelector.Click
+    Private Sub pnlPageSelector_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles pnlPageSelector.Click, lblPageNbr.Click
         Me.mRemoveMenu()
         Me.pnlPage2Ctls.BringToFront()
     End Sub
 
-    Private Sub pnlPageSelector2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles pnlPageSelector2.Click
+    Private Sub pnlPageSelector2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles pnlPageSelector2.Click, lblPageNbr2.Click
         Me.mRemoveMenu()
         Me.pnlPage1Ctls.BringToFront()
     End Sub
