@@ -120,6 +120,7 @@ L0:
     ''' CreateProcess fills these fields, so their order must match its process information layout:
     ''' two handles, then two ids.
     ''' </summary>
+    <Runtime.InteropServices.StructLayout(Runtime.InteropServices.LayoutKind.Sequential)> _
     Public Class ProcessInfo
         Public hProcess As IntPtr
         Public hThread As IntPtr

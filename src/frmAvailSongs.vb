@@ -16,6 +16,7 @@ Public Class frmAvailSongs
     ' The ProcessInfo structure holds the handles to the newly started
     ' process and its primary thread that are returned in the
     ' PROCESS_INFORMATION structure.
+    <Runtime.InteropServices.StructLayout(Runtime.InteropServices.LayoutKind.Sequential)> _
     Public Class ProcessInfo
         ''' <summary>
         ''' Fields stay in this order because the native call fills them in PROCESS_INFORMATION

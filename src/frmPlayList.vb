@@ -27,6 +27,7 @@ Partial Public Class frmPlayList
         ByVal lpszCurrentDir As IntPtr, ByVal si() As Byte, _
         ByVal pi As ProcessInfo) As Integer
 
+    <Runtime.InteropServices.StructLayout(Runtime.InteropServices.LayoutKind.Sequential)> _
     Public Class ProcessInfo
         Public hProcess As IntPtr
         Public hThread As IntPtr
