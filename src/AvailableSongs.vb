@@ -438,16 +438,16 @@ Friend Module AvailableSongs
             ' below, even with empty strings, so no column is left null.
             nullSong = TypeOf dr("ArtistSongName") Is DBNull
 
-            ' Only sections flagged as changed are encoded. An unchanged section keeps its stored
-            ' text in an existing row.
-            If oSaveSong.SectionADataChanged Then SectionA = BitConverter.ToString(oSaveSong.SectionA)
-            If oSaveSong.SectionBDataChanged Then SectionB = BitConverter.ToString(oSaveSong.SectionB)
-            If oSaveSong.SectionCDataChanged Then SectionC = BitConverter.ToString(oSaveSong.SectionC)
-            If oSaveSong.SectionDDataChanged Then SectionD = BitConverter.ToString(oSaveSong.SectionD)
-            If oSaveSong.SectionEDataChanged Then SectionE = BitConverter.ToString(oSaveSong.SectionE)
-            If oSaveSong.SectionFDataChanged Then SectionF = BitConverter.ToString(oSaveSong.SectionF)
-            If oSaveSong.SectionGDataChanged Then SectionG = BitConverter.ToString(oSaveSong.SectionG)
-            If oSaveSong.SectionHDataChanged Then SectionH = BitConverter.ToString(oSaveSong.SectionH)
+            ' Only sections flagged as changed, or set on a new row, are encoded. An unchanged
+            ' section keeps its stored text in an existing row.
+            If oSaveSong.SectionADataChanged OrElse (nullSong AndAlso oSaveSong.SectionA IsNot Nothing) Then SectionA = BitConverter.ToString(oSaveSong.SectionA)
+            If oSaveSong.SectionBDataChanged OrElse (nullSong AndAlso oSaveSong.SectionB IsNot Nothing) Then SectionB = BitConverter.ToString(oSaveSong.SectionB)
+            If oSaveSong.SectionCDataChanged OrElse (nullSong AndAlso oSaveSong.SectionC IsNot Nothing) Then SectionC = BitConverter.ToString(oSaveSong.SectionC)
+            If oSaveSong.SectionDDataChanged OrElse (nullSong AndAlso oSaveSong.SectionD IsNot Nothing) Then SectionD = BitConverter.ToString(oSaveSong.SectionD)
+            If oSaveSong.SectionEDataChanged OrElse (nullSong AndAlso oSaveSong.SectionE IsNot Nothing) Then SectionE = BitConverter.ToString(oSaveSong.SectionE)
+            If oSaveSong.SectionFDataChanged OrElse (nullSong AndAlso oSaveSong.SectionF IsNot Nothing) Then SectionF = BitConverter.ToString(oSaveSong.SectionF)
+            If oSaveSong.SectionGDataChanged OrElse (nullSong AndAlso oSaveSong.SectionG IsNot Nothing) Then SectionG = BitConverter.ToString(oSaveSong.SectionG)
+            If oSaveSong.SectionHDataChanged OrElse (nullSong AndAlso oSaveSong.SectionH IsNot Nothing) Then SectionH = BitConverter.ToString(oSaveSong.SectionH)
 
             If Not newSong AndAlso Not mbSongListUpdated Then
                 mbSongListUpdated = CBool(CBool(nullSong) OrElse Not dr("ArtistSongName") = oSaveSong.ArtistSongName)
