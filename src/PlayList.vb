@@ -292,8 +292,11 @@ AbortToUser:
             Return True
         End If
 
-        ' no index to go on, use the name in the playlist
-        coPlayList.Remove(ArtistSongName)
+        ' no index to go on, remove each entry with the name, from the last back
+        For iIdx = coPlayList.Count To 1 Step -1
+            oItem = CType(coPlayList(iIdx), PlayListItem)
+            If oItem.ArtistSongName = ArtistSongName Then RemoveSong(ArtistSongName, oItem.Index)
+        Next
         ' An emptied list returns to the not-started state.
         If coPlayList.Count = 0 Then
             miCurrentIndex = -1
