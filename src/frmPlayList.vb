@@ -196,7 +196,7 @@ Partial Public Class frmPlayList
         ' The copy is inserted above before the original is removed, and the selection is then set
         ' explicitly to the new position.
         lstSongs.Items.Insert(iSelPosition - 1, lstSongs.SelectedItem)
-        lstSongs.Items.RemoveAt(lstSongs.SelectedIndex)
+        lstSongs.Items.RemoveAt(iSelPosition + 1)
         lstSongs.SelectedIndex = iSelPosition - 1
         ' Called directly so the arrow images and Order items match the new position.
         lstSongs_SelectedIndexChanged(sender, e)
@@ -216,7 +216,7 @@ Proc_Exit:
         ' with A selected inserts at 2 giving A,B,A,C; removing index 0 leaves B,A,C and selects
         ' 1.
         lstSongs.Items.Insert(iSelPosition + 2, lstSongs.SelectedItem)
-        lstSongs.Items.RemoveAt(lstSongs.SelectedIndex)
+        lstSongs.Items.RemoveAt(iSelPosition)
         lstSongs.SelectedIndex = iSelPosition + 1
         lstSongs_SelectedIndexChanged(sender, e)
 
