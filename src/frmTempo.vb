@@ -163,6 +163,7 @@ Public Class frmTempo
         _SectH.Invalidate()
 
         txtArtistSong.Text = moSong.ArtistSongName
+        msOrigArtistSongName = moSong.ArtistSongName
         ' Setting nbrBPM.Text raises nbrBPM_ValueChanged. That is why callers reset mbDataChanged
         ' after mLoadSong.
         nbrBPM.Text = moSong.BeatsPerMinute
@@ -678,6 +679,7 @@ Public Class frmTempo
                 Case eStartStyle.EditSong
             End Select
             Me.mbDataChanged = False
+            msOrigArtistSongName = moSong.ArtistSongName
             lbReturnToList = True
         End If
         Utils.ShowWaitCursor(False)
