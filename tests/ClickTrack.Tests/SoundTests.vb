@@ -89,4 +89,32 @@ Public Class SoundTests
             End Sub)
     End Sub
 
+    <Fact>
+    Public Sub SongScreenPlaysItsClickTrackAndResetsPlayAtTheEnd()
+        TestUI.Run(
+            Sub()
+                TestUI.WriteSongs("Apple")
+                File.WriteAllText(TestUI.SongFile, File.ReadAllText(TestUI.SongFile).Replace("SongFileName=""""", "SongFileName=""" & WriteWave(2400) & """"))
+                Dim oList As frmAvailSongs = TestUI.StartProgram()
+                oList.mnuSongEdit.PerformClick()
+                Dim oSong As frmTempo = TestUI.SongScreen()
+                Assert.Equal("1", oSong.picAttach.Text)
+                PlayList.BeatKeeper.BeatsPerMinute = 600
+
+                oSong.cmdPlay.PerformClick()
+                Assert.Equal("Playing Click Track", oSong.lblTapTempo.Text)
+                TestUI.WaitFor(Function() oSong.cmdPlay.Text = "Play")
+                Assert.False(PlayList.PlayInProgress)
+                Assert.Equal(1, TestUI.LogLines("waveOutWrite").Length)
+
+                ' Looped, it plays until stopped.
+                TestUI.Tap(oSong.picLoop)
+                oSong.cmdPlay.PerformClick()
+                TestUI.WaitFor(Function() TestUI.LogLines("waveOutWrite").Length >= 3)
+                oSong.cmdPlay.PerformClick()
+                Assert.False(PlayList.PlayInProgress)
+                Assert.Empty(TestUI.LogLines("PlaySound"))
+            End Sub)
+    End Sub
+
 End Class

@@ -106,7 +106,7 @@ Friend Module TestUI
     Public Sub WaitFor(ByVal Condition As Func(Of Boolean), Optional ByVal Seconds As Integer = 20)
         Dim dEnd As Date = Date.Now.AddSeconds(Seconds)
         Do Until Condition()
-            If Date.Now > dEnd Then Throw New TimeoutException("The program did not get there in time.")
+            If Date.Now > dEnd Then Throw New TimeoutException("The program did not get there in time. " & msUnexpected)
             Pump(10)
         Loop
     End Sub
@@ -126,6 +126,16 @@ Friend Module TestUI
         WaitFor(Function() Form.ActiveForm Is oForm)
         Return oForm
     End Function
+
+    ''' <summary>Takes the step that returns to the song list, and waits until the list is back.</summary>
+    Public Sub BackTo(ByVal List As frmAvailSongs, ByVal [Step] As Action)
+        Dim bActivated As Boolean = False
+        Dim oActivated As EventHandler = Sub() bActivated = True
+        AddHandler List.Activated, oActivated
+        [Step]()
+        WaitFor(Function() bActivated)
+        RemoveHandler List.Activated, oActivated
+    End Sub
 
     ''' <summary>Waits until a song screen has loaded its song.</summary>
     Public Function SongScreen() As frmTempo
@@ -160,6 +170,16 @@ Friend Module TestUI
         Dim oLast As Point = Points.Last()
         Raise(Target, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, oLast.X, oLast.Y, 0))
     End Sub
+
+    ''' <summary>The song the song file holds under this name, or Nothing.</summary>
+    Public Function SavedSong(ByVal Name As String) As XElement
+        Return XDocument.Load(SongFile).Root.Elements().FirstOrDefault(Function(e) CStr(e.Attribute("ArtistSongName")) = Name)
+    End Function
+
+    ''' <summary>The bytes of a section of a saved song, as the song file holds them.</summary>
+    Public Function SavedNotes(ByVal Name As String, ByVal Section As String) As Byte()
+        Return CStr(SavedSong(Name).Attribute(Section)).Split("-"c).Select(Function(h) Convert.ToByte(h, 16)).ToArray()
+    End Function
 
     Public Function LogLines(ByVal Prefix As String) As String()
         If Not File.Exists(LogFile) Then Return New String() {}
