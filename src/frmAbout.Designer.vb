@@ -33,7 +33,7 @@ Partial Public Class frmAbout
         'lblVersion
         '
         Me.lblVersion.Location = New System.Drawing.Point(81, 80)
-        Me.lblVersion.Size = New System.Drawing.Size(75, 12)
+        Me.lblVersion.Size = New System.Drawing.Size(75, 15)
         Me.lblVersion.Text = "Version 1.1.0"
         Me.lblVersion.TextAlign = System.Drawing.ContentAlignment.TopCenter
         '
@@ -70,7 +70,7 @@ Partial Public Class frmAbout
         'cmdOk
         '
         Me.cmdOk.Location = New System.Drawing.Point(184, 123)
-        Me.cmdOk.Size = New System.Drawing.Size(38, 20)
+        Me.cmdOk.Size = New System.Drawing.Size(38, 22)
         Me.cmdOk.Text = "Ok"
         '
         'PictureBox1
