@@ -71,6 +71,10 @@ Friend Module TestUI
                     Catch
                     End Try
                 Next
+                ' Closed song screens still listen to the one beat keeper; a new process has none.
+                For Each sEvent As String In {"PlayCompletedEvent", "UpdateBeatNumberEvent"}
+                    GetType(clsBeatKeeper).GetField(sEvent, BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(PlayList.BeatKeeper, Nothing)
+                Next
                 oTimer.Stop()
                 oQueue.Dispose()
             End Sub)
