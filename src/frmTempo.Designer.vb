@@ -26,7 +26,7 @@ Partial Class frmTempo
     Friend WithEvents cmdPlay As System.Windows.Forms.Button
     Friend WithEvents picLoop As System.Windows.Forms.PictureBox
     Friend WithEvents imgLoop As System.Windows.Forms.ImageList
-    Friend WithEvents nbrBPM As System.Windows.Forms.NumericUpDown
+    Friend WithEvents nbrBPM As TempoUpDown
     Friend WithEvents txtBPM As System.Windows.Forms.TextBox
     Friend WithEvents pnlPage2Ctls As System.Windows.Forms.Panel
     Friend WithEvents pnlPageSelector2 As System.Windows.Forms.Panel
@@ -77,7 +77,7 @@ Partial Class frmTempo
         Me.pnlTapTempo = New System.Windows.Forms.Panel
         Me.lblTapTempo = New System.Windows.Forms.Label
         Me.Timer1 = New System.Windows.Forms.Timer
-        Me.nbrBPM = New System.Windows.Forms.NumericUpDown
+        Me.nbrBPM = New TempoUpDown
         Me.txtArtistSong = New System.Windows.Forms.TextBox
         Me.lblArtistSong = New System.Windows.Forms.Label
         Me.cmdNext = New System.Windows.Forms.Button

@@ -956,7 +956,7 @@ Public Class frmTempo
 
     Private Sub txtBPM_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtBPM.LostFocus
         mHideMenu()
-        If Not IsNumeric(txtBPM) Then
+        If Not IsNumeric(txtBPM.Text) Then
             txtBPM.Text = miBPM
         End If
     End Sub

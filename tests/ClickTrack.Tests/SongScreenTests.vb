@@ -127,6 +127,35 @@ Public Class SongScreenTests
     End Sub
 
     <Fact>
+    Public Sub TypedTempoIsKeptPlayedAndStepped()
+        TestUI.Run(
+            Sub()
+                Dim oList As frmAvailSongs = TestUI.StartProgram()
+                oList.mnuSongNew.PerformClick()
+                Dim oSong As frmTempo = TestUI.SongScreen()
+                oSong.txtArtistSong.Text = "Beta Tune"
+                oSong.cmdPlay.PerformClick()
+                For Each sTempo As String In {"120", "75"}
+                    oSong.txtBPM.Focus()
+                    oSong.txtBPM.Text = ""
+                    For Each sDigit As Char In sTempo
+                        oSong.txtBPM.Text &= sDigit
+                    Next
+                    oSong.txtArtistSong.Focus()
+                    TestUI.Pump(20)
+                    Assert.Equal(sTempo, oSong.txtBPM.Text)
+                    Assert.Equal(CInt(sTempo), PlayList.BeatKeeper.BeatsPerMinute)
+                Next
+                oSong.cmdSave.PerformClick()
+                Assert.Equal("75", CStr(TestUI.SavedSong("Beta Tune").Attribute("BPM")))
+                oSong.nbrBPM.UpButton()
+                Assert.Equal("76", oSong.txtBPM.Text)
+                oSong.cmdSave.PerformClick()
+                Assert.Equal("76", CStr(TestUI.SavedSong("Beta Tune").Attribute("BPM")))
+            End Sub)
+    End Sub
+
+    <Fact>
     Public Sub ClearedSectionIsSavedEmpty()
         TestUI.Run(
             Sub()
