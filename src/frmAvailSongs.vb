@@ -162,7 +162,7 @@ Public Class frmAvailSongs
         Dim lPrevIndex As Integer = lstSongs.SelectedIndex
 
         If lstSongs.Items.Count > 0 Then
-            If lPrevIndex <= lstSongs.Items.Count - 1 Then
+            If lPrevIndex >= 0 AndAlso lPrevIndex <= lstSongs.Items.Count - 1 Then
                 lstSongs.SelectedIndex = lPrevIndex
             Else
                 lstSongs.SelectedIndex = 0

@@ -98,6 +98,9 @@ Public Class SongScreenTests
                 Assert.Null(TestUI.SavedSong("Apple"))
                 Assert.NotNull(TestUI.SavedSong("Banana"))
                 Assert.Equal(0, PlayList.coPlayList.Count)
+                Assert.Equal("Banana", oList.lstSongs.SelectedItem)
+                oList.mnuSongEdit.PerformClick()
+                Assert.Equal("Banana", TestUI.SongScreen().txtArtistSong.Text)
             End Sub)
     End Sub
 
