@@ -781,6 +781,9 @@ Public Class frmTempo
     Private Sub mRemoveMenu()
         Me.Menu = Nothing
         Me.Focus()
+        ' The desktop form passes its focus on to its active control. When that control keeps it,
+        ' as a tap takes none, a page takes it instead and the arrows reach ProcessDialogKey.
+        If Me.ActiveControl.Focused Then Me.pnlPage1Ctls.Focus()
         Me.Refresh()
     End Sub
 
@@ -1084,6 +1087,19 @@ Public Class frmTempo
         End Select
         MyBase.OnKeyDown(e)
     End Sub
+
+    ''' <summary>
+    ''' On the desktop the arrows come here, and not to OnKeyDown, when the control that has the
+    ''' keyboard does not take them itself as the name and tempo boxes do.
+    ''' </summary>
+    Protected Overrides Function ProcessDialogKey(ByVal keyData As System.Windows.Forms.Keys) As Boolean
+        Select Case keyData
+            Case Windows.Forms.Keys.Left, Windows.Forms.Keys.Up, Windows.Forms.Keys.Right, Windows.Forms.Keys.Down
+                Me.OnKeyDown(New System.Windows.Forms.KeyEventArgs(keyData))
+                Return True
+        End Select
+        Return MyBase.ProcessDialogKey(keyData)
+    End Function
 
     Private Sub picHelp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles picHelp.Click
 

@@ -191,11 +191,16 @@ Public Class SongScreenTests
                 Assert.False(PageTwoInFront())
                 TestUI.Tap(oSong.lblPageNbr)
                 Assert.True(PageTwoInFront())
+                TestUI.Press(oSong, Keys.Left)
+                Assert.False(PageTwoInFront())
+                TestUI.Press(oSong, Keys.Down)
+                Assert.True(PageTwoInFront())
                 TestUI.Tap(oSong.lblPageNbr2)
                 Assert.False(PageTwoInFront())
-                TestUI.Raise(oSong, "OnKeyDown", New KeyEventArgs(Keys.Down))
-                Assert.True(PageTwoInFront())
-                TestUI.Raise(oSong, "OnKeyDown", New KeyEventArgs(Keys.Left))
+
+                ' In the tempo box the arrows stay in the box.
+                oSong.txtBPM.Focus()
+                TestUI.Press(oSong, Keys.Down)
                 Assert.False(PageTwoInFront())
             End Sub)
     End Sub

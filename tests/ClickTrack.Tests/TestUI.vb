@@ -160,6 +160,16 @@ Friend Module TestUI
         Target.GetType().GetMethod(OnEvent, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Target, {Args})
     End Sub
 
+    ''' <summary>Presses a key as the message loop hands it to the form's control with the keyboard.</summary>
+    Public Sub Press(ByVal Target As Form, ByVal Key As Keys)
+        Dim oFocused As Control = Target.ActiveControl
+        Dim oMessage As Message = Message.Create(oFocused.Handle, &H100, New IntPtr(Key), IntPtr.Zero)
+        If oFocused.PreProcessControlMessage(oMessage) <> PreProcessControlState.MessageProcessed Then
+            oFocused.GetType().GetMethod("WndProc", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(oFocused, {oMessage})
+        End If
+        Pump(20)
+    End Sub
+
     Public Sub Tap(ByVal Target As Control)
         Raise(Target, "OnClick", EventArgs.Empty)
         Pump(20)
