@@ -47,7 +47,12 @@ Public Class frmAvailSongs
     ''' Closing this form ends the application, because its Closed handler calls Application.Exit.
     ''' </summary>
     Public Shared Sub Main()
-        Application.Run(New frmAvailSongs)
+        ' Run without a main form. With one, Mono sends each quit request to the main form's window:
+        ' the message box the About form shows while closing takes the first, and the window is gone
+        ' before Application.Exit sends the second.
+        Dim oForm As New frmAvailSongs
+        oForm.Show()
+        Application.Run()
     End Sub
 
     Public Sub New()
