@@ -326,11 +326,13 @@ Friend Module AvailableSongs
                 ' The play list entry is removed before the file changes, so the play list never
                 ' points to a song that is gone.
                 PlayList.RemoveSong(ArtistSongName, 0)
+                moSongs.Items.Remove(ArtistSongName)
 
-                ' Deleting the last song removes the file rather than writing an empty list. The
-                ' next SaveSong then rebuilds it through CreateXML.
+                ' Deleting the last song removes the file and the row rather than writing an empty
+                ' list. The next SaveSong then rebuilds it through CreateXML.
                 If dsSongs.Tables("Song").Rows.Count = 1 Then
                     File.Delete(SongsXML)
+                    dsSongs.Tables("Song").Rows.Clear()
                 Else
                     Dim drRow As DataRow
                     Dim iSongId As Integer = oSong.SongId
@@ -408,13 +410,14 @@ Friend Module AvailableSongs
                         iRow = i
                     ElseIf iRow = 0 Then
                         ' Names are compared without regard to case. If the user agrees to
-                        ' overwrite, the existing row is reused and the song is treated as already
-                        ' loaded, so no new row or id is made.
+                        ' overwrite, the existing row and its id are reused and the song is treated
+                        ' as already loaded, so no new row or id is made.
                         If StrComp(oSaveSong.ArtistSongName, dsSongs.Tables("Song").Rows(i)("ArtistSongName"), CompareMethod.Text) = 0 Then
                             If MsgBox("A song with the same name already exists." & vbCrLf & vbCrLf & "Do you wish to override it?", MsgBoxStyle.Information Or MsgBoxStyle.YesNo, "Existing Artist Song Name") = MsgBoxResult.No Then
                                 Return False
                             End If
                             iSongId = CInt(dr("SongId"))
+                            oSaveSong.SongId = iSongId
                             iRow = i
                             oSaveSong.Loaded = True
                             Exit For
@@ -498,12 +501,16 @@ Friend Module AvailableSongs
         Dim oPlayListItem As PlayList.PlayListItem
         Dim oSong As Songs.Song
 
-        ' The song collection is 1-based here.
+        ' The song collection is 1-based here. The song is keyed by its new name, unless that key
+        ' is taken already, as by the same name in other letter case.
         For i = 1 To moSongs.Count
             oSong = CType(moSongs.Item(i), Songs.Song)
             If oSong.ArtistSongName = OldArtistSongName Then
-                moSongs.Items.Remove(i)
-                moSongs.Items.Add(CObj(oSong), CStr(i), Nothing, Nothing)
+                If Not moSongs.IsItem(NewArtistSongName) Then
+                    moSongs.Items.Remove(i)
+                    moSongs.Items.Add(CObj(oSong), NewArtistSongName, Nothing, Nothing)
+                End If
+                oSong.ArtistSongName = NewArtistSongName
             End If
         Next
 

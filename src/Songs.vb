@@ -31,6 +31,7 @@ Class Songs
             If SongId = -1 Then
                 SongId = Col.Count
             End If
+            NewSong.SongId = CInt(SongId)
 
             ' Add the song to the collection
             Col.Add(NewSong, NewSong.ArtistSongName)

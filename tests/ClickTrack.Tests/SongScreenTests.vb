@@ -98,9 +98,43 @@ Public Class SongScreenTests
                 Assert.Null(TestUI.SavedSong("Apple"))
                 Assert.NotNull(TestUI.SavedSong("Banana"))
                 Assert.Equal(0, PlayList.coPlayList.Count)
+                Assert.False(AvailableSongs.AvailableSongs.IsItem("Apple"))
                 Assert.Equal("Banana", oList.lstSongs.SelectedItem)
                 oList.mnuSongEdit.PerformClick()
-                Assert.Equal("Banana", TestUI.SongScreen().txtArtistSong.Text)
+                Dim oSong As frmTempo = TestUI.SongScreen()
+                Assert.Equal("Banana", oSong.txtArtistSong.Text)
+
+                ' With the last song deleted, a new song saved twice is the only song in the file.
+                TestUI.BackTo(oList, AddressOf oSong.Close)
+                TestUI.Answer("Yes")
+                oList.mnuSongDelete.PerformClick()
+                oList.mnuSongNew.PerformClick()
+                oSong = TestUI.SongScreen()
+                oSong.txtArtistSong.Text = "Cherry"
+                oSong.cmdSave.PerformClick()
+                oSong.nbrBPM.UpButton()
+                oSong.cmdSave.PerformClick()
+                Assert.Equal({"Cherry"}, XDocument.Load(TestUI.SongFile).Root.Elements().Select(Function(e) CStr(e.Attribute("ArtistSongName"))))
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub NewSongUnderATakenNameOverwritesItOnce()
+        TestUI.Run(
+            Sub()
+                TestUI.WriteSongs("Apple", "Banana")
+                Dim oList As frmAvailSongs = TestUI.StartProgram()
+                oList.mnuSongNew.PerformClick()
+                Dim oSong As frmTempo = TestUI.SongScreen()
+                oSong.txtArtistSong.Text = "Banana"
+                TestUI.Answer("Yes")
+                oSong.cmdSave.PerformClick()
+                Assert.StartsWith("Existing Artist Song Name: A song with the same name already exists.", Messages(0))
+                ' Saved again, it is the song it overwrote, and nothing is asked.
+                oSong.nbrBPM.UpButton()
+                oSong.cmdSave.PerformClick()
+                Assert.Equal("101", CStr(TestUI.SavedSong("Banana").Attribute("BPM")))
+                Assert.Equal(2, XDocument.Load(TestUI.SongFile).Root.Elements().Count())
             End Sub)
     End Sub
 
@@ -171,7 +205,7 @@ Public Class SongScreenTests
                 Assert.Equal("Clear Intro: Are you sure that you wish to clear the Intro notes?", Messages(0))
                 oSong.cmdSave.PerformClick()
 
-                Dim oSaved As New FreestyleText
+                Dim oSaved As New FreestyleText With {.Size = New Size(214, 34)}
                 oSaved.Clear()
                 oSaved.DrawSignature(TestUI.SavedNotes("Apple", "SectionA"), Graphics.FromImage(New Bitmap(1, 1)))
                 Assert.Empty(oSaved.Lines)
