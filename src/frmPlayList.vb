@@ -154,9 +154,9 @@ Partial Public Class frmPlayList
         ' Playlist positions are 1-based, so the list box index is shifted by one.
         PlayList.RemoveSong(lstSongs.SelectedItem.ToString, iSelPosition + 1)
         lstSongs.Items.RemoveAt(iSelPosition)
-        ' The first true case wins. The selection stays at the removed position only while it is
-        ' below the new last index, otherwise it steps back one. Example: removing index 1 of 4
-        ' leaves 3 items and keeps index 1.
+        ' The first true case wins. The selection stays at the removed position while a song still
+        ' sits there, otherwise it steps back one. Example: removing index 1 of 3 leaves 2 items
+        ' and keeps index 1.
         Select Case True
             Case lstSongs.Items.Count = 0
                 mnuMoveDown.Enabled = False
@@ -166,6 +166,7 @@ Partial Public Class frmPlayList
                 cmdPlay.Enabled = False
                 mnuRemove.Enabled = False
                 mnuClearAll.Enabled = False
+                mnuSongsShowDetail.Enabled = False
                 Exit Sub
             Case lstSongs.Items.Count = 1
                 mnuMoveDown.Enabled = False
@@ -174,7 +175,7 @@ Partial Public Class frmPlayList
                 picMoveDown.Image = imgUpDown.Images(miDownDisabled)
                 cmdPlay.Enabled = True
                 lstSongs.SelectedIndex = 0
-            Case iSelPosition < (lstSongs.Items.Count - 1)
+            Case iSelPosition <= (lstSongs.Items.Count - 1)
                 lstSongs.SelectedIndex = iSelPosition
                 cmdPlay.Enabled = True
             Case Else
@@ -259,6 +260,7 @@ Proc_Exit:
         mnuRemove.Enabled = False
         mnuClearAll.Enabled = False
         cmdPlay.Enabled = False
+        mnuSongsShowDetail.Enabled = False
 
     End Sub
 

@@ -37,10 +37,15 @@ Public Class ScreensTests
                 oPlayList.cmdPlay.PerformClick()
                 Dim oSong As frmTempo = TestUI.SongScreen()
                 Assert.Equal("Banana", oSong.txtArtistSong.Text)
+                ' A song renamed here is still found when Next comes round to it.
+                oSong.txtArtistSong.Text = "Blueberry"
+                oSong.cmdSave.PerformClick()
                 oSong.cmdNext.PerformClick()
                 Assert.Equal("Cherry", oSong.txtArtistSong.Text)
                 oSong.cmdNext.PerformClick()
                 Assert.Equal("Apple", oSong.txtArtistSong.Text)
+                oSong.cmdNext.PerformClick()
+                Assert.Equal("Blueberry", oSong.txtArtistSong.Text)
                 oSong.Close()
                 TestUI.WaitFor(Function() oPlayList.Visible)
 
@@ -52,9 +57,15 @@ Public Class ScreensTests
                 oPlayList.mnuClearAll.PerformClick()
                 Assert.Empty(aShown())
                 Assert.Equal(0, PlayList.coPlayList.Count)
+                Assert.False(oPlayList.mnuSongsShowDetail.Enabled)
 
                 TestUI.BackTo(oList, AddressOf oPlayList.mnuAdd.PerformClick)
                 Assert.True(oPlayList.IsDisposed)
+                ' Removing the last song leaves no detail to show either.
+                oList.mnuPlayListAdd.PerformClick()
+                oPlayList = ShowPlayList(oList)
+                oPlayList.mnuRemove.PerformClick()
+                Assert.False(oPlayList.mnuSongsShowDetail.Enabled)
             End Sub)
     End Sub
 
