@@ -119,11 +119,9 @@ Module PlayList
     Public Function PlaySongFile(ByVal SongFileName As String, ByVal LoopSong As Boolean) As Boolean
 
         Try
-            If mbPlayInProgress Then
-                ' Clears the remembered tempo so the next PlaySong with a tempo starts playback
-                ' rather than merging with this file.
-                miCurrentBPM = 0
-            End If
+            ' Clears the remembered tempo so the next PlaySong with a tempo starts playback
+            ' rather than merging with this file.
+            miCurrentBPM = 0
 
             ' Start playing the song
             BeatKeeper.SongFileName = SongFileName
@@ -369,6 +367,7 @@ AbortToUser:
             ' Get the next one
             miCurrentIndex += 1
         End If
+        NextSong = True
 
     End Function
 

@@ -17,6 +17,8 @@ Public Class PlayListRulesTests
                 Assert.True(PlayList.SkipToSong("Banana"))
                 Assert.Equal("Cherry", PlayList.GetNextSong())
                 Assert.False(PlayList.SkipToSong("Durian"))
+                Assert.True(PlayList.NextSong())
+                Assert.Equal("Apple", PlayList.GetCurrentSong())
             End Sub)
     End Sub
 

@@ -66,6 +66,18 @@ Public Class SoundTests
                 Assert.True(PlayList.PlayInProgress)
                 Assert.Equal(2, TestUI.LogLines("waveOutOpen").Length)
                 PlayList.StopSong()
+
+                ' A tempo asked for while a track plays ends with it, and is then no repeat of the
+                ' same tempo asked for after the next track.
+                Dim iWrites As Integer = TestUI.LogLines("waveOutWrite").Length
+                PlayList.PlaySongFile(sFile, False)
+                TestUI.WaitFor(Function() TestUI.LogLines("waveOutWrite").Length > iWrites)
+                PlayList.PlaySong(600)
+                TestUI.WaitFor(Function() Not PlayList.PlayInProgress)
+                PlayList.PlaySongFile(sFile, False)
+                PlayList.PlaySong(600)
+                Assert.Equal("", PlayList.BeatKeeper.SongFileName)
+                PlayList.StopSong()
             End Sub)
     End Sub
 
