@@ -9,8 +9,8 @@ Imports Microsoft.WindowsCE.Forms
 Imports System.Collections
 
 ''' <summary>
-''' Freehand drawing control. Each stroke is kept in Lines as a Point array and drawn onto a 214 by
-''' 34 memory bitmap.
+''' Freehand drawing control. Each stroke is kept in Lines as a Point array and drawn onto a memory
+''' bitmap of the control's size.
 ''' </summary>
 Public Class FreestyleText
     Inherits System.Windows.Forms.Control
@@ -281,10 +281,13 @@ L0:
     ''' Any existing drawing is discarded and the bitmap is filled white.
     ''' </summary>
     Private Sub InitMemoryBitmap()
-        _bmp = New Bitmap(214, 34)
+        If _graphics IsNot Nothing Then _graphics.Dispose()
+        If _bmp IsNot Nothing Then _bmp.Dispose()
+        _bmp = New Bitmap(Width, Height)
         _graphics = Graphics.FromImage(_bmp)
         Dim brush As New SolidBrush(Color.White)
-        _graphics.FillRectangle(brush, 0, 0, 214, 34)
+        _graphics.FillRectangle(brush, 0, 0, Width, Height)
+        brush.Dispose()
     End Sub
 
     Private Sub RaiseSignatureUpdateEvent()

@@ -36,9 +36,8 @@ Public Class Network
 
     Public Shared Function GetBytes(ByVal bits() As Byte, _
                 ByRef bitsIndex As Integer, ByVal length As Integer) As Byte()
-        ' The array declared here holds length + 1 bytes. The last one stays zero, and the index
-        ' advances by length only.
-        Dim abBuffer(length) As Byte
+        ' The array declared here holds length bytes, and the index advances by as many.
+        Dim abBuffer(length - 1) As Byte
 
         Buffer.BlockCopy(bits, bitsIndex, abBuffer, 0, length)
 

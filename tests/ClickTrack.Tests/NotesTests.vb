@@ -12,11 +12,24 @@ Public Class NotesTests
         Assert.Equal(aLines.Cast(Of Point())(), oNotes.Lines.Cast(Of Point())())
         ' The bytes drawn are rebuilt from the lines unchanged.
         Assert.Equal(SignatureData.GetBytes(214, 34, aLines), oNotes(False))
+        Dim iIndex As Integer = 4
+        Assert.Equal(Text.Encoding.ASCII.GetBytes("Freestyle"), Network.GetBytes(oNotes(False), iIndex, 9))
+    End Sub
+
+    <Fact>
+    Public Sub StrokesStayOnNotesOfAnotherSize()
+        Dim oNotes As New FreestyleText With {.Size = New Size(300, 50)}
+        Dim oScreen As New Bitmap(300, 50)
+        Dim Paint As Action = Sub() TestUI.Raise(oNotes, "OnPaint", New PaintEventArgs(Graphics.FromImage(oScreen), oNotes.ClientRectangle))
+        Paint()
+        TestUI.Draw(oNotes, New Point(10, 10), New Point(250, 10))
+        Paint()
+        Assert.Equal(Color.Black.ToArgb(), oScreen.GetPixel(200, 10).ToArgb())
     End Sub
 
     <Fact>
     Public Sub ForeignBytesAreRefused()
-        Dim oNotes As New FreestyleText
+        Dim oNotes As New FreestyleText With {.Size = New Size(214, 34)}
         oNotes.Clear()
         Dim oStream As New MemoryStream
         Network.WriteString(oStream, "FreestyleTexx")
