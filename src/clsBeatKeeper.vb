@@ -271,6 +271,7 @@ Public Class clsBeatKeeper
             ReDim moSecondaryWave(CInt(oStream.Length))
 
             oStream.Read(moSecondaryWave, 0, CInt(Fix(oStream.Length)))
+            oStream.Close()
         End If
 
     End Sub

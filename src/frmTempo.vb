@@ -877,6 +877,7 @@ Public Class frmTempo
                 mSetNextButton()
             End If
         End If
+        lOpenDlg.Dispose()
 
     End Sub
     Private Sub picLoop_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles picLoop.Click
