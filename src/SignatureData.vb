@@ -41,7 +41,7 @@ Public Class SignatureData
         If Data.Length - iIndex < 4 Then Return False
         Dim iLength As Integer = Network.GetInt32(Data, iIndex)
         If iLength <> mcHeader.Length OrElse Data.Length - iIndex < iLength Then Return False
-        If Encoding.ASCII.GetString(Network.GetBytes(Data, iIndex, iLength), 0, iLength) <> mcHeader Then
+        If Encoding.ASCII.GetString(Network.GetBytes(Data, iIndex, iLength)) <> mcHeader Then
             Return False
         End If
 

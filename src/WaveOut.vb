@@ -144,12 +144,11 @@ Public Class WaveOut
                 iIndex += 4
                 Dim iSize As Integer = Network.GetInt32(abFile, iIndex)
                 If iSize < 0 OrElse iSize > abFile.Length - iIndex Then Return False
-                Dim abChunk(iSize - 1) As Byte
-                Buffer.BlockCopy(abFile, iIndex, abChunk, 0, iSize)
+                Dim abChunk As Byte() = Network.GetBytes(abFile, iIndex, iSize)
                 If sChunk = "fmt " Then Format = abChunk
                 If sChunk = "data" Then Data = abChunk
                 ' Chunks start on even offsets.
-                iIndex += iSize + (iSize And 1)
+                iIndex += iSize And 1
             Loop
         Catch ex As IOException
             Return False
