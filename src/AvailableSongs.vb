@@ -188,7 +188,6 @@ Friend Module AvailableSongs
     Public Function LoadSong(ByVal ArtistSongName As String, ByRef LoadedSong As Songs.Song) As Boolean
         Try
             Dim dr As DataRow
-            Dim lNextSongId As Long
             Dim sArrayData As String
             Dim SectionA() As String
             Dim i As Integer
@@ -214,7 +213,6 @@ Friend Module AvailableSongs
                 Return True
             End If
 
-            lNextSongId = 0
             sArrayData = ""
 
             For Each dr In dsSongs.Tables("Song").Rows
@@ -367,7 +365,6 @@ Friend Module AvailableSongs
             Dim nullSong As Boolean
             Dim newSong As Boolean = False
             Dim findSongNotLast As Boolean
-            Dim lNextSongId As Long
             Dim iSongId As Integer
             Dim iRow, i As Integer
 
@@ -378,8 +375,7 @@ Friend Module AvailableSongs
             '-----------------------------------------------
             ' First if the Song file doesn't exist then just create it with this one
             If Not File.Exists(SongsXML) Then
-                lNextSongId = NextSongId
-                oSaveSong.SongId = CInt(lNextSongId)
+                oSaveSong.SongId = NextSongId
                 If CreateXML(oSaveSong) Then
                     newSong = True
                     SongListUpdated = True
@@ -453,7 +449,7 @@ Friend Module AvailableSongs
             If oSaveSong.SectionHDataChanged OrElse (nullSong AndAlso oSaveSong.SectionH IsNot Nothing) Then SectionH = BitConverter.ToString(oSaveSong.SectionH)
 
             If Not newSong AndAlso Not mbSongListUpdated Then
-                mbSongListUpdated = CBool(CBool(nullSong) OrElse Not dr("ArtistSongName") = oSaveSong.ArtistSongName)
+                mbSongListUpdated = nullSong OrElse Not dr("ArtistSongName") = oSaveSong.ArtistSongName
                 mbPlayListUpdated = mbSongListUpdated
             End If
             dr("ArtistSongName") = oSaveSong.ArtistSongName
@@ -504,11 +500,11 @@ Friend Module AvailableSongs
         ' The song collection is 1-based here. The song is keyed by its new name, unless that key
         ' is taken already, as by the same name in other letter case.
         For i = 1 To moSongs.Count
-            oSong = CType(moSongs.Item(i), Songs.Song)
+            oSong = moSongs.Item(i)
             If oSong.ArtistSongName = OldArtistSongName Then
                 If Not moSongs.IsItem(NewArtistSongName) Then
                     moSongs.Items.Remove(i)
-                    moSongs.Items.Add(CObj(oSong), NewArtistSongName, Nothing, Nothing)
+                    moSongs.Items.Add(oSong, NewArtistSongName)
                 End If
                 oSong.ArtistSongName = NewArtistSongName
             End If

@@ -251,7 +251,6 @@ AbortToUser:
         Dim iIdx As Integer
         Dim iOldIdx As Integer
         Dim oItem As PlayListItem
-        Dim oCompareItem As PlayListItem
 
         On Error GoTo AbortToUser
 
@@ -280,8 +279,7 @@ AbortToUser:
                 oItem = CType(coPlayList(iIdx), PlayListItem)
                 If oItem.Index > iOldIdx Then
                     ' PlayListItem is a class, so this changes the item held in the collection.
-                    oCompareItem = oItem
-                    oCompareItem.Index -= 1
+                    oItem.Index -= 1
                 End If
             Next
 
@@ -417,9 +415,9 @@ AbortToUser:
         End If
 
         ' Is the end of the play list reached
-        Dim bEndOfPlayList As Object = CBool(miCurrentIndex = coPlayList.Count OrElse miCurrentIndex < 0)
+        Dim bEndOfPlayList As Boolean = miCurrentIndex = coPlayList.Count OrElse miCurrentIndex < 0
 
-        If CBool(bEndOfPlayList) Then
+        If bEndOfPlayList Then
             miCurrentIndex = 1
         Else
             miCurrentIndex += 1
@@ -432,7 +430,7 @@ AbortToUser:
             oItem = CType(coPlayList(iIdx), PlayListItem)
 
             ' At the end of the playlist?
-            If CBool(bEndOfPlayList) Then
+            If bEndOfPlayList Then
 
                 ' Just get the first one in the list
                 If oItem.Index = 1 Then

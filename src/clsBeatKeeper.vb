@@ -241,7 +241,7 @@ Public Class clsBeatKeeper
                 ' SND_ASYNC returns at once so the tick is not blocked. SND_MEMORY treats the byte
                 ' array as a whole WAV image.
                 WCE_PlaySoundBytes(moSecondaryWave, _
-                        IntPtr.Zero, CInt(Fix(Flags.SND_ASYNC Or Flags.SND_MEMORY)))
+                        IntPtr.Zero, Flags.SND_ASYNC Or Flags.SND_MEMORY)
                 ' Listeners get the beat just clicked, before it advances.
                 RaiseEvent UpdateBeatNumber(miBeatNbr)
 
@@ -270,7 +270,7 @@ Public Class clsBeatKeeper
             ' ReDim(n) makes n + 1 bytes, so one trailing zero byte follows the WAV data.
             ReDim moSecondaryWave(CInt(oStream.Length))
 
-            oStream.Read(moSecondaryWave, 0, CInt(Fix(oStream.Length)))
+            oStream.Read(moSecondaryWave, 0, CInt(oStream.Length))
             oStream.Close()
         End If
 

@@ -279,7 +279,7 @@ Public Class frmTempo
             ' Worked example: if the stored intervals total 540 ticks over 10 taps, the average is
             ' 54 ticks and 90 / 54 * 60 gives 100 BPM. miCount is at least 1 here because it is
             ' incremented just above.
-            Dim liBPM As Integer = CInt(Int(90 / (CDbl(liTimeElapsedTotal) / CDbl(miCount)) * 60))
+            Dim liBPM As Integer = CInt(Int(90 / (liTimeElapsedTotal / miCount) * 60))
             'BPM measured when tapping tends to be about 10% too high.
             If liBPM > 245 Then
                 'If the guy tenmpos at 250 then it is very close to the float
