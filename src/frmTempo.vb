@@ -310,10 +310,10 @@ Public Class frmTempo
         If Me.cmdPlay.Text = "Stop" Then
             PlayList.StopSong()
             Me.lblTapTempo.Text = "Tap here to set tempo"
-            Me.picBeat1.Image = imgListBeats.Images(2)
-            Me.picBeat2.Image = imgListBeats.Images(2)
-            Me.picBeat3.Image = imgListBeats.Images(2)
-            Me.picBeat4.Image = imgListBeats.Images(2)
+            Me.picBeat1.Image = imgListBeats.Images(eBeatPicture.None)
+            Me.picBeat2.Image = imgListBeats.Images(eBeatPicture.None)
+            Me.picBeat3.Image = imgListBeats.Images(eBeatPicture.None)
+            Me.picBeat4.Image = imgListBeats.Images(eBeatPicture.None)
             cmdPlay.Text = "Play"
             Me.pnlTapTempo.BackColor = Color.LightBlue
             Me.pnlLights.Visible = False
