@@ -214,10 +214,10 @@ Public Class FreestyleText
 
         _graphics.DrawLine(_pen, xStart, yStart, xEnd, yEnd)
         ' Errors from Refresh are ignored, since the bitmap already holds the line.
-        On Error GoTo L0
+        On Error GoTo Proc_Exit
         Refresh()
 
-L0:
+Proc_Exit:
         Return
 
     End Sub

@@ -85,11 +85,12 @@ Partial Public Class frmAbout
 
     Protected Overrides Sub OnClosed(ByVal e As System.EventArgs)
 
-        ' If no parent form was assigned, the null access jumps to L0 so closing still completes.
-        On Error GoTo L0
+        ' If no parent form was assigned, the null access jumps to Proc_Exit, so closing still
+        ' completes.
+        On Error GoTo Proc_Exit
 
         Me.ParentForm.Visible = True
-L0:
+Proc_Exit:
     End Sub
 
     Public Declare Function CreateProcess Lib "CoreDll.dll" (ByVal imageName As String _

@@ -78,21 +78,21 @@ Public Class frmAvailSongs
     ''' selection.
     ''' </summary>
     Private Sub mLoadAvailSongs(Optional ByVal UpdateButtonStates As Boolean = True)
-        Dim moSong As Songs.Song
+        Dim oSong As Songs.Song
         Dim lPrevSongListFound As Boolean = False
         ' This defaults to the first row. If several names match the last saved song, the last
         ' match wins.
-        Dim bStartSong As Integer = 0
+        Dim iStartSong As Integer = 0
 
         lstSongs.Items.Clear()
 
         AvailableSongs.LoadAvailableSongs()
-        For Each moSong In AvailableSongs.AvailableSongs.Items
+        For Each oSong In AvailableSongs.AvailableSongs.Items
             ' show just the name in the song list
-            lstSongs.Items.Add(moSong.ArtistSongName)
+            lstSongs.Items.Add(oSong.ArtistSongName)
             ' If the song is the last song saved, then select it in the list
-            If moSong.ArtistSongName = AvailableSongs.LastSongSaved Then
-                bStartSong = lstSongs.Items.Count - 1
+            If oSong.ArtistSongName = AvailableSongs.LastSongSaved Then
+                iStartSong = lstSongs.Items.Count - 1
             End If
             lPrevSongListFound = True
         Next
@@ -101,7 +101,7 @@ Public Class frmAvailSongs
         If lPrevSongListFound Then
             ' The index is only set when at least one song was added, because index 0 is out of
             ' range on an empty list.
-            lstSongs.SelectedIndex = bStartSong
+            lstSongs.SelectedIndex = iStartSong
         End If
 
         If UpdateButtonStates Then
@@ -319,13 +319,13 @@ Public Class frmAvailSongs
         Dim pi As New ProcessInfo
         ' VB array bounds are inclusive, so this buffer holds 129 bytes.
         Dim si(128) As Byte
-        Dim tmp As String
-        Dim cmdline As String = "iexplore.exe"
+        Dim sHelpFile As String
+        Dim sProgram As String = "iexplore.exe"
 
         ' The help page path is passed to the browser as its command line.
-        tmp = AvailableSongs.AppPath & "/Help.htm"
+        sHelpFile = AvailableSongs.AppPath & "/Help.htm"
 
-        CreateProcess(cmdline, tmp, IntPtr.Zero, IntPtr.Zero, 0, 0, IntPtr.Zero, IntPtr.Zero, si, pi)
+        CreateProcess(sProgram, sHelpFile, IntPtr.Zero, IntPtr.Zero, 0, 0, IntPtr.Zero, IntPtr.Zero, si, pi)
 
     End Sub
 

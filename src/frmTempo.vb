@@ -1106,10 +1106,10 @@ Public Class frmTempo
 
         Dim pi As New ProcessInfo()
         Dim si(128) As Byte
-        Dim cmd As String = "iexplore.exe"
-        Dim cmd2 As String = AvailableSongs.AppPath & "/Song Detail Screen.htm"
+        Dim sProgram As String = "iexplore.exe"
+        Dim sHelpFile As String = AvailableSongs.AppPath & "/Song Detail Screen.htm"
 
-        CreateProcess(cmd, cmd2, IntPtr.Zero, IntPtr.Zero, 0, 0, IntPtr.Zero, IntPtr.Zero, si, pi)
+        CreateProcess(sProgram, sHelpFile, IntPtr.Zero, IntPtr.Zero, 0, 0, IntPtr.Zero, IntPtr.Zero, si, pi)
 
     End Sub
 
